@@ -14,7 +14,7 @@ Public Class Form2
     End Sub
 
     Private pi As New ProcessInfo
-    Public Declare Function CreateProcess Lib "coredll.Dll" (ByRef strImageName As String, ByRef strCmdLine As String, ByVal pProcessAttributes As IntPtr, ByVal pThreadAttributes As IntPtr, ByVal bInheritsHandle As Integer, ByVal dwCreationFlags As Integer, ByVal pEnvironment As IntPtr, ByVal pCurrentDir As IntPtr, ByVal bArray() As Byte, ByVal oProc As ProcessInfo) As Integer
+    Public Declare Function CreateProcess Lib "coredll.Dll" (ByVal strImageName As String, ByVal strCmdLine As String, ByVal pProcessAttributes As IntPtr, ByVal pThreadAttributes As IntPtr, ByVal bInheritsHandle As Integer, ByVal dwCreationFlags As Integer, ByVal pEnvironment As IntPtr, ByVal pCurrentDir As IntPtr, ByVal bArray() As Byte, ByVal oProc As ProcessInfo) As Integer
 
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' If kernel.xml or its Skin column is missing, only the failing statements are skipped and
@@ -29,7 +29,7 @@ Public Class Form2
         Dim a As New DataSet
         Dim i As String
         Dim s As String
-        a.ReadXml(GetDirectoryName(GetExecutingAssembly.GetName.CodeBase) & "\kernel.xml")  ' open config file
+        a.ReadXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")  ' open config file
         i = a.Tables("XML").Rows(0).Item("Skin") ' get skin name
         ' And binds tighter than Or, so this matches a small screen in either orientation, such as
         ' 240x320 or 320x240, but not 480x640.
@@ -39,11 +39,11 @@ Public Class Form2
                 ' This replaces every "64" in the name, not only the first.
                 i = i.Replace("64", "32")
                 a.Tables("XML").Rows(0).Item("Skin") = i
-                a.WriteXml(GetDirectoryName(GetExecutingAssembly.GetName.CodeBase) & "\kernel.xml")
+                a.WriteXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")
 
             End If
         End If
-        s = GetDirectoryName(GetExecutingAssembly().GetName().CodeBase) & "\bin\kernel.exe"
+        s = GetDirectoryName(GetExecutingAssembly().Location) & "\bin\kernel.exe"
         Dim ss As String = ""
         Dim abt(128) As Byte
         CreateProcess(s, ss, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, abt, pi)
@@ -70,6 +70,7 @@ End Class
 ''' <summary>
 ''' The field order must match the Win32 PROCESS_INFORMATION structure that CreateProcess fills.
 ''' </summary>
+<Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)>
 Public Class ProcessInfo
     Public Process As Integer
     Public Thread As Integer

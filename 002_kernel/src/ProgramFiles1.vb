@@ -29,7 +29,7 @@ Private m_bitmap As Bitmap
 
     Public Sub New(ByVal hwnd As IntPtr)
 
-        m_bitmap = New Bitmap(AppPath + "\Art\1046.jpg")
+        m_bitmap = New Bitmap(AppPath + "/Art/1046.jpg")
 
         '-----------------------------------------------------------------
         ' Set the destination window for the mouse moves.

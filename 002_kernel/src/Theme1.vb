@@ -84,16 +84,16 @@ Public Class Theme1
 
             Dim DS As New DataSet
             ' kernel.xml sits next to the running assembly.
-            DS.ReadXml(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\kernel.xml")
+            DS.ReadXml(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\kernel.xml")
             DS.Tables("XML").Rows(0).Item("Skin") = img_load
-            DS.WriteXml(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\kernel.xml")
+            DS.WriteXml(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\kernel.xml")
 
             Me.Parent.Controls.Remove(Me)
 
             Dim restart As New ProcessInfo
 
             ' Starts reboot.exe and then exits, so the shell comes back up with the saved skin.
-            CreateProcess(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\reboot.exe", "", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, restart)
+            CreateProcess(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\reboot.exe", "", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, restart)
 
             System.Windows.Forms.Application.Exit()
 
@@ -108,7 +108,7 @@ Public Class Theme1
     Private Sub Theme1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' If the preview image is missing, it is skipped and the frame is still drawn.
         On Error Resume Next
-        e.Graphics.DrawImage(New Bitmap(AppPath & "\Art\" & img_load.Replace(".xml", "") & ".gif"), 10, 70)
+        e.Graphics.DrawImage(New Bitmap(AppPath & "/Art/" & img_load.Replace(".xml", "") & ".gif"), 10, 70)
 
         ' The frame is drawn after the preview so that it lies over it.
         e.Graphics.DrawImage(Image0, New Rectangle(0, myTitleBar.Height, Image0.Width, Image0.Height), 0, 0, Image0.Width, Image0.Height, GraphicsUnit.Pixel, m_mattr)

@@ -11,7 +11,7 @@ Module CORE
     ''' Points one folder above the executable's folder. Skin, art and icon paths below are resolved
     ''' from here.
     ''' </summary>
-    Public AppPath As String = Path.GetDirectoryName([Assembly].GetExecutingAssembly().GetName().CodeBase) + "\..\"
+    Public AppPath As String = Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/../"
 
     Public m_mattr As ImageAttributes = New Imaging.ImageAttributes
 
@@ -70,7 +70,7 @@ Module CORE
         SettingsDataset = New DataSet
         ' kernel.xml sits beside the executable, not under AppPath. Only row 0 of table XML is
         ' used.
-        SettingsDataset.ReadXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\kernel.xml")
+        SettingsDataset.ReadXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\kernel.xml")
 
         img_load = SettingsDataset.Tables("XML").Rows(0).Item("Skin")
         ' welcome1 keeps the value read before the flag is cleared and saved below.
@@ -79,7 +79,7 @@ Module CORE
 
         'Zamiana OFF w XML
         SettingsDataset.Tables("XML").Rows(0).Item("Welcome") = 0
-        SettingsDataset.WriteXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\kernel.xml")
+        SettingsDataset.WriteXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\kernel.xml")
 
 
         SettingsDataset = New DataSet
@@ -129,6 +129,7 @@ Module CORE
     Public FontSize As Font
 End Module
 
+<StructLayout(LayoutKind.Sequential)>
 Public Class ProcessInfo
     Public Process As Integer
     Public Thread As Integer

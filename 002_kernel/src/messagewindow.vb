@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 Imports Microsoft.WindowsCE.Forms
 Imports System.Runtime.InteropServices
 Public Class PanelMsgGenerator

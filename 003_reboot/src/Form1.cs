@@ -11,6 +11,7 @@ namespace reboot
 	/// Field order must match the native PROCESS_INFORMATION layout, which CreateProcess fills
 	/// through this reference.
 	/// </summary>
+	[StructLayout(LayoutKind.Sequential)]
 	public class ProcessInfo
 	{
 		public int Process;
@@ -24,8 +25,8 @@ namespace reboot
 
 		[DllImport("coredll.Dll", EntryPoint = "CreateProcess", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
 		public static extern int CreateProcess(
-											[MarshalAs(UnmanagedType.VBByRefStr)] ref string strImageName,
-											[MarshalAs(UnmanagedType.VBByRefStr)] ref string strCmdLine,
+											string strImageName,
+											string strCmdLine,
 											IntPtr pProcessAttributes,
 											IntPtr pThreadAttributes,
 											int bInheritsHandle,
@@ -42,9 +43,9 @@ namespace reboot
 			String ProcessPath;
 			String CommandLine;
 			// Resolves to SimpleOS.exe in the parent of the folder this launcher runs from.
-			ProcessPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + "\\..\\\\SimpleOS.exe";
+			ProcessPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + "\\..\\\\SimpleOS.exe";
 			CommandLine = "";
-			CreateProcess(ref ProcessPath, ref CommandLine, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, new byte[129], ProInfo);
+			CreateProcess(ProcessPath, CommandLine, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, new byte[129], ProInfo);
 			// Exits at once without waiting for the started shell.
 			Application.Exit();
 		}

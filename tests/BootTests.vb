@@ -1,0 +1,21 @@
+Public Class BootTests
+    <Fact>
+    Sub ShellBootsFromTheShippedData()
+        Reset()
+        Dim files = Directory.GetFiles(Root & "/Desktop")
+        Boot(Sub(k)
+                 Assert.Single(k.Controls.OfType(Of Start)())
+                 Assert.Single(k.Controls.OfType(Of TaskBar1)())
+                 Assert.Single(k.Controls.OfType(Of WelcomeForm)())
+                 Dim icons = k.Controls.OfType(Of Icon1)().ToList()
+                 Assert.Equal(files.Length + 1, icons.Count)
+                 For Each f In files
+                     Dim r = Row(f)
+                     Assert.Contains(icons, Function(i) i.Location = New Point(r("X"), r("Y")))
+                 Next
+                 Assert.Equal(New Point(480 - 84, 640 - k.myStart.Height - 84), icons.Last().Location)
+             End Sub)
+        Assert.Equal("0", Row(Root & "/bin/kernel.xml")("Welcome"))
+        Boot(Sub(k) Assert.Empty(k.Controls.OfType(Of WelcomeForm)()))
+    End Sub
+End Class

@@ -1,0 +1,111 @@
+''' <summary>
+''' Runs the programs of the test layout (.test/, made by build.sh test): kernel.exe and these tests in
+''' bin/, the shell's data beside it.
+''' </summary>
+Module Shell
+    Public ReadOnly Root As String = Path.GetFullPath(Path.GetDirectoryName(GetType(Shell).Assembly.Location) & "/..")
+    ReadOnly Source As String = Root & "/../002_kernel"
+    Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+    ''' <summary>The texts of the message boxes closed since the last Reset.</summary>
+    Public Messages As New List(Of String)
+
+    ''' <summary>Lays bin/kernel.xml and Desktop/ anew from the shipped data.</summary>
+    Sub Reset()
+        Messages.Clear()
+        File.Copy(Source & "/kernel.xml", Root & "/bin/kernel.xml", True)
+        If Directory.Exists(Root & "/Desktop") Then Directory.Delete(Root & "/Desktop", True)
+        Directory.CreateDirectory(Root & "/Desktop")
+        For Each f In Directory.GetFiles(Source & "/Desktop")
+            File.Copy(f, Root & "/Desktop/" & Path.GetFileName(f))
+        Next
+    End Sub
+
+    ''' <summary>Starts the shell as its Sub Main does and runs check on it once it shows; closes every message box.</summary>
+    Sub Boot(check As Action(Of kernel.kernel))
+        Dim failure As Exception = Nothing
+        Dim started As New Timer With {.Interval = 300}
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler started.Tick, Sub()
+                                     started.Stop()
+                                     Try
+                                         check(Application.OpenForms.OfType(Of kernel.kernel)().Single())
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
+                                     Application.Exit()
+                                 End Sub
+        AddHandler closer.Tick, Sub() CloseMessages()
+        started.Start()
+        closer.Start()
+        kernel.kernel.Main()
+        closer.Stop()
+        StopStarted()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    Sub CloseMessages()
+        For Each box In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+            Messages.AddRange(box.GetType().GetFields(Flags).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box))))
+            box.Close()
+        Next
+    End Sub
+
+    ''' <summary>Ends the programs that this test started from the test layout.</summary>
+    Sub StopStarted()
+        For round = 1 To 5
+            Threading.Thread.Sleep(200)
+            For Each p In Started()
+                Try
+                    Process.GetProcessById(p).Kill()
+                Catch ex As Exception
+                End Try
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The ids of the processes, other than this one, whose command line names a file of the test layout.</summary>
+    Function Started() As List(Of Integer)
+        Dim ids As New List(Of Integer)
+        For Each d In Directory.GetDirectories("/proc")
+            Dim id As Integer
+            If Not Integer.TryParse(Path.GetFileName(d), id) OrElse id = Process.GetCurrentProcess().Id Then Continue For
+            Try
+                If File.ReadAllText(d & "/cmdline").Contains(Root & "/") Then ids.Add(id)
+            Catch ex As IOException
+            End Try
+        Next
+        Return ids
+    End Function
+
+    ''' <summary>Waits up to five seconds for a file that a started program writes.</summary>
+    Function WaitFor(file As String) As String
+        For round = 1 To 50
+            If IO.File.Exists(file) AndAlso New FileInfo(file).Length > 0 Then Return IO.File.ReadAllText(file)
+            Threading.Thread.Sleep(100)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>A member of a form or control that the program keeps to itself.</summary>
+    Function Part(owner As Object, name As String) As Object
+        Dim p = owner.GetType().GetProperty(name, Flags)
+        If p IsNot Nothing Then Return p.GetValue(owner)
+        Return owner.GetType().GetField(name, Flags).GetValue(owner)
+    End Function
+
+    ''' <summary>Raises a control's event as Windows Forms does, through its On method.</summary>
+    Sub Raise(target As Control, onEvent As String, Optional e As EventArgs = Nothing)
+        GetType(Control).GetMethod(onEvent, Flags).Invoke(target, {If(e, EventArgs.Empty)})
+    End Sub
+
+    Function Pointer(x As Integer, y As Integer) As MouseEventArgs
+        Return New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+    End Function
+
+    ''' <summary>Row 0 of table XML of a data file, as the programs read it.</summary>
+    Function Row(file As String) As DataRow
+        Dim ds As New DataSet
+        ds.ReadXml(file)
+        Return ds.Tables("XML").Rows(0)
+    End Function
+End Module
