@@ -6,7 +6,9 @@ cd "$(dirname "$0")"
 dotnet build SimpleOS.slnx -nologo -v q
 gcc -shared -fPIC -O2 -o out/bin/coredll.Dll stubs/coredll/coredll.c
 gcc -O2 -o out/bin/psShutXP.exe stubs/psShutXP/psShutXP.c
-cp -r -n 002_kernel/Art 002_kernel/Desktop 002_kernel/Applications 002_kernel/Icons out/
+cp -r 002_kernel/Art 002_kernel/Applications 002_kernel/Icons out/
+# The shell's state (its skin, the icons' places) stays from run to run.
+cp -r -n 002_kernel/Desktop out/
 cp -n 002_kernel/kernel.xml out/bin/
 [ "${1:-}" = test ] || exit 0
 
@@ -14,5 +16,5 @@ rm -rf .test && cp -r out .test && rm -rf .test/Desktop .test/bin/kernel.xml
 cp -n tests/bin/* .test/bin/
 runner=$(dotnet nuget locals global-packages -l | sed 's/^[^/]*//')xunit.runner.console/2.9.3/tools/net472/xunit.console.exe
 export MONO_IOMAP=all
-xvfb-run -a -s "-screen 0 480x640x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -notrait Screen=Small
-xvfb-run -a -s "-screen 0 240x320x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -trait Screen=Small
+timeout 900 xvfb-run -a -s "-screen 0 480x640x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -notrait Screen=Small
+timeout 900 xvfb-run -a -s "-screen 0 240x320x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -trait Screen=Small

@@ -11,7 +11,7 @@ Public Class BootTests
                  Assert.Equal(files.Length + 1, icons.Count)
                  For Each f In files
                      Dim r = Row(f)
-                     Assert.Contains(icons, Function(i) i.Location = New Point(r("X"), r("Y")))
+                     Assert.True(icons.Any(Function(i) i.Location = New Point(r("X"), r("Y"))), f & " " & String.Join(";", icons.Select(Function(i) Part(i, "_Text") & i.Location.ToString())) & " pointer " & Control.MousePosition.ToString())
                  Next
                  Assert.Equal(New Point(480 - 84, 640 - k.myStart.Height - 84), icons.Last().Location)
              End Sub)

@@ -12,6 +12,10 @@ Module Shell
     ''' <summary>Lays bin/kernel.xml and Desktop/ anew from the shipped data.</summary>
     Sub Reset()
         Messages.Clear()
+        ' As at a program's start: no icon pressed yet.
+        GetType(kernel.kernel).Assembly.GetType("kernel.CORE").GetField("IconArray").SetValue(Nothing, 0)
+        ' The pointer rests on the read-out at the top, where no icon or window of a test lies.
+        Cursor.Position = New Point(Screen.PrimaryScreen.Bounds.Width - 60, 10)
         File.Copy(Source & "/kernel.xml", Root & "/bin/kernel.xml", True)
         If Directory.Exists(Root & "/Desktop") Then Directory.Delete(Root & "/Desktop", True)
         Directory.CreateDirectory(Root & "/Desktop")
@@ -20,28 +24,53 @@ Module Shell
         Next
     End Sub
 
-    ''' <summary>Starts the shell as its Sub Main does and runs check on it once it shows; closes every message box.</summary>
-    Sub Boot(check As Action(Of kernel.kernel))
+    ''' <summary>
+    ''' Runs work on a thread of its own, as a program has it: a message loop's quit and late messages
+    ''' stay with its thread.
+    ''' </summary>
+    Sub OnNewThread(work As Action)
         Dim failure As Exception = Nothing
-        Dim started As New Timer With {.Interval = 300}
-        Dim closer As New Timer With {.Interval = 100}
-        AddHandler started.Tick, Sub()
-                                     started.Stop()
-                                     Try
-                                         check(Application.OpenForms.OfType(Of kernel.kernel)().Single())
-                                     Catch ex As Exception
-                                         failure = ex
-                                     End Try
-                                     Application.Exit()
-                                 End Sub
-        AddHandler closer.Tick, Sub() CloseMessages()
-        started.Start()
-        closer.Start()
-        kernel.kernel.Main()
-        closer.Stop()
-        StopStarted()
+        Dim thread As New Threading.Thread(Sub()
+                                               Try
+                                                   work()
+                                               Catch ex As Exception
+                                                   failure = ex
+                                               End Try
+                                           End Sub)
+        thread.SetApartmentState(Threading.ApartmentState.STA)
+        thread.Start()
+        thread.Join()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
+
+    ''' <summary>Starts the shell as its Sub Main does and runs check on it once it shows; closes every message box.</summary>
+    Function Boot(check As Action(Of kernel.kernel)) As kernel.kernel
+        Dim shell As kernel.kernel = Nothing
+        OnNewThread(Sub()
+                        Dim failure As Exception = New Exception("The shell's loop ended before the check ran")
+                        Dim started As New Timer With {.Interval = 300, .Enabled = True}
+                        Dim closer As New Timer With {.Interval = 100, .Enabled = True}
+                        AddHandler started.Tick, Sub()
+                                                     started.Stop()
+                                                     failure = Nothing
+                                                     Try
+                                                         shell = Application.OpenForms.OfType(Of kernel.kernel)().Single()
+                                                         check(shell)
+                                                     Catch ex As Exception
+                                                         failure = ex
+                                                     End Try
+                                                     ' Exit once: the program itself may have ended its loop.
+                                                     If Application.OpenForms.Count > 0 Then Application.Exit()
+                                                 End Sub
+                        AddHandler closer.Tick, Sub() CloseMessages()
+                        Application.DoEvents()
+                        kernel.kernel.Main()
+                        closer.Stop()
+                        If failure IsNot Nothing Then Throw failure
+                    End Sub)
+        StopStarted()
+        Return shell
+    End Function
 
     Sub CloseMessages()
         For Each box In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
@@ -107,5 +136,33 @@ Module Shell
         Dim ds As New DataSet
         ds.ReadXml(file)
         Return ds.Tables("XML").Rows(0)
+    End Function
+End Module
+
+Module Desk
+    ''' <summary>A value of the shell's module CORE.</summary>
+    Function Core(name As String) As Object
+        Return GetType(kernel.kernel).Assembly.GetType("kernel.CORE").GetField(name).GetValue(Nothing)
+    End Function
+
+    Function Icon(k As kernel.kernel, text As String) As Icon1
+        Return k.Controls.OfType(Of Icon1)().Single(Function(i) CStr(Part(i, "_Text")) = text)
+    End Function
+
+    ''' <summary>Presses a desktop icon and double-clicks it.</summary>
+    Sub Open(k As kernel.kernel, text As String)
+        Dim i = Icon(k, text)
+        Raise(i, "OnMouseDown", Pointer(5, 5))
+        Raise(i, "OnDoubleClick")
+    End Sub
+
+    ''' <summary>Moves the pointer to x, y over a control and clicks there.</summary>
+    Sub Click(target As Control, x As Integer, y As Integer)
+        Raise(target, "OnMouseMove", Pointer(x, y))
+        Raise(target, "OnClick")
+    End Sub
+
+    Function Readout(k As kernel.kernel) As String
+        Return CType(Part(k, "lblMouseXY"), Label).Text
     End Function
 End Module

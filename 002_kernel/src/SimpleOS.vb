@@ -174,7 +174,7 @@ Public Class kernel
         e.Graphics.DrawImage(CORE.backgroundImage, New Rectangle(0, 0, CType(CORE.backgroundImage.Width, Integer), CType(CORE.backgroundImage.Height, Integer)), 0, 0, CType(CORE.backgroundImage.Width, Integer), CType(CORE.backgroundImage.Height, Integer), GraphicsUnit.Pixel, CORE.m_mattr)
     End Sub 'OnPaint
     Shared Sub Main()
-        System.Windows.Forms.Application.Run(New kernel)
+        System.Windows.Forms.Application.Run(My.Forms.kernel)
     End Sub
 
     Public Sub UpdateMouse(ByVal x As Integer, ByVal y As Integer, ByVal ctrl As String)

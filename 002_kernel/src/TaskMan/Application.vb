@@ -63,12 +63,31 @@ Public Class Application
 
         lstProcess = New ListBox
         lstProcess.Location = New Point(10, myTitleBar.Height + 5)
-        lstProcess.Size = New Size(Width - 20, 350)
+        lstProcess.Size = New Size(Width - 20, Height - myTitleBar.Height - 85)
         lstProcess.Font = CORE.FontSize
         Controls.Add(lstProcess)
 
         ' Bound directly to the process snapshot, so each list item is a ToolHelp.Process.
         lstProcess.DataSource = ToolHelp.Process.GetProcesses()
+
+        lblThreadCount = New Label
+        lblThreadCount.Location = New Point(10, lstProcess.Bottom + 5)
+        lblThreadCount.Size = New Size(Width - 20, 20)
+        Controls.Add(lblThreadCount)
+
+        lblBaseAddress = New Label
+        lblBaseAddress.Location = New Point(10, lblThreadCount.Bottom)
+        lblBaseAddress.Size = New Size(Width - 20, 20)
+        Controls.Add(lblBaseAddress)
+
+        cmdRefresh = New Button
+        cmdRefresh.Location = New Point(10, lblBaseAddress.Bottom + 5)
+        cmdRefresh.Size = New Size(80, 25)
+        cmdRefresh.Text = "Refresh"
+        Controls.Add(cmdRefresh)
+
+        AddHandler lstProcess.SelectedIndexChanged, AddressOf lstProcess_SelectedIndexChanged
+        AddHandler cmdRefresh.Click, AddressOf cmdRefresh_Click
 
     End Sub
 

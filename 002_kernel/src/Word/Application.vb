@@ -60,6 +60,8 @@ Public Class Application
         Image(0) = New Bitmap(img_frm(0))
         Image(1) = New Bitmap(img_frm(1))
         Image(2) = New Bitmap(img_frm(2))
+        Image(4) = New Bitmap(img_frm(4))
+        Image(5) = New Bitmap(img_frm(5))
 
         myTextBox = New TextBox(_txt)
         ' Places the text box 4 px below the title bar and the first two toolbar images.
