@@ -162,6 +162,17 @@ Module Desk
         Raise(target, "OnClick")
     End Sub
 
+    ''' <summary>Checks a window's title bar zones: maximize, restore, then close.</summary>
+    Sub MaximizeRestoreClose(k As kernel.kernel, window As Control, width As Integer, height As Integer)
+        Dim bar = CType(Part(window, "myTitleBar"), Control)
+        Raise(bar, "OnMouseMove", Pointer(width - 40, 10))
+        Assert.Equal(New Rectangle(0, 0, 480, 610), window.Bounds)
+        Raise(bar, "OnMouseMove", Pointer(480 - 40, 10))
+        Assert.Equal(New Rectangle(10, 50, width, height), window.Bounds)
+        Raise(bar, "OnMouseMove", Pointer(width - 20, 10))
+        Assert.False(k.Controls.Contains(window))
+    End Sub
+
     Function Readout(k As kernel.kernel) As String
         Return CType(Part(k, "lblMouseXY"), Label).Text
     End Function

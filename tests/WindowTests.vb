@@ -1,16 +1,5 @@
 ''' <summary>The shell's windows: Welcome, My Computer, Word and Theme.</summary>
 Public Class WindowTests
-    ''' <summary>Checks a window's title bar zones: maximize, restore, then close.</summary>
-    Sub MaximizeRestoreClose(k As kernel.kernel, window As Control, width As Integer, height As Integer)
-        Dim bar = CType(Part(window, "myTitleBar"), Control)
-        Raise(bar, "OnMouseMove", Pointer(width - 40, 10))
-        Assert.Equal(New Rectangle(0, 0, 480, 610), window.Bounds)
-        Raise(bar, "OnMouseMove", Pointer(480 - 40, 10))
-        Assert.Equal(New Rectangle(10, 50, width, height), window.Bounds)
-        Raise(bar, "OnMouseMove", Pointer(width - 20, 10))
-        Assert.False(k.Controls.Contains(window))
-    End Sub
-
     <Fact>
     Sub WelcomeWindowRisesOnAClickAndClosesOnItsZone()
         Reset()

@@ -94,7 +94,7 @@ Public Class Application
     Private Sub cmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' The data source is cleared first so that binding the new snapshot rebuilds the list.
-        lstProcess.DataSource = ""
+        lstProcess.DataSource = Nothing
         lstProcess.DataSource = toolhelp.Process.GetProcesses()
 
     End Sub
