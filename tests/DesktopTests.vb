@@ -6,6 +6,8 @@ Public Class DesktopTests
         Cursor.Position = New Point(300, 300)
         Boot(Sub(k)
                  Dim word = Icon(k, "Word")
+                 Raise(word, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
+                 Assert.Equal(New Point(120, 150), word.Location)
                  Raise(word, "OnMouseDown", Pointer(5, 5))
                  Raise(word, "OnMouseMove", Pointer(5, 5))
                  Assert.Equal(New Point(249, 249), word.Location)

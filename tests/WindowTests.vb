@@ -9,8 +9,11 @@ Public Class WindowTests
                  k.myStart.BringToFront()
                  Raise(CType(Part(welcome, "PictureBox1"), Control), "OnClick")
                  Assert.Equal(0, k.Controls.GetChildIndex(welcome))
-                 Raise(CType(Part(welcome, "myTitleBar"), Control), "OnMouseMove", Pointer(welcome.Width - 20, 10))
+                 Dim bar = CType(Part(welcome, "myTitleBar"), Control)
+                 Raise(bar, "OnMouseMove", Pointer(welcome.Width - 20, 10))
                  Assert.False(k.Controls.Contains(welcome))
+                 ' Mono still hands the removed window the pointer's next move.
+                 Raise(bar, "OnMouseMove", Pointer(welcome.Width - 20, 10))
              End Sub)
     End Sub
 

@@ -163,6 +163,8 @@ Public Class kernel
         CORE.CreateProcess(param, param2, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
     End Sub
     Private Sub iconMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' A stylus moves only while it presses; a mouse that passes over an icon drags nothing.
+        If e.Button = MouseButtons.None Then Exit Sub
         ' This moves the icon at CORE.IconArray, not the sender, and centres it under the pointer.
         ' For example, with a 64 wide icon and MousePosition.X 200, X becomes 168.
         ico(CORE.IconArray).Location = New Point(MousePosition.X - ico(CORE.IconArray).Width / 2, MousePosition.Y - ico(CORE.IconArray).Height / 2)
@@ -297,6 +299,7 @@ Public Class kernel
     End Function
 
     Private Sub ico_myBin_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ico_myBin.MouseMove
+        If e.Button = MouseButtons.None Then Exit Sub
         ico_myBin.Location = New Point(MousePosition.X - ico_myBin.Width / 2, MousePosition.Y - ico_myBin.Height / 2)
     End Sub
 

@@ -63,7 +63,7 @@ Public Class Theme1
     Private Sub Theme1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
 
         If (e.X > Me.Width - 10 - 20 And e.X < Me.Width - 10) And (e.Y > 3 And e.Y < 30) Then
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
             Exit Sub
         End If
 
@@ -88,7 +88,7 @@ Public Class Theme1
             DS.Tables("XML").Rows(0).Item("Skin") = img_load
             DS.WriteXml(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\kernel.xml")
 
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
 
             Dim restart As New ProcessInfo
 
@@ -99,7 +99,7 @@ Public Class Theme1
 
         ElseIf (e.X > CORE._x(12) And e.X < CORE._xx(12)) And (e.Y > CORE._y(12) And e.Y < CORE._yy(12)) Then
             ' Slot 12 closes the window without saving.
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
         End If
 
 

@@ -79,7 +79,7 @@ Public Class WelcomeForm
         ' Moving the mouse over the title bar strip 10 to 30 pixels from the right edge removes
         ' this control from its parent. No click is needed.
         If e.X > Width - 10 - 20 And e.X < Width - 10 And e.Y > 1 And e.Y < 30 Then
-            Parent.Controls.Remove(Me)
+            Parent?.Controls.Remove(Me)
         End If
     End Sub
 

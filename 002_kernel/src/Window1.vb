@@ -72,7 +72,7 @@ Public Class Window1
     ''' </summary>
     Private Sub Window1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
         If (e.X > (Me.Width - 10 - 20)) And (e.X < (Me.Width - 10)) And (e.Y > 3 And e.Y < 30) Then
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
            
         ElseIf e.X > (Me.Width - 10 - 20 - 3 - 20) And e.X < (Me.Width - 10 - 20 - 3) And (e.Y > 3 And e.Y < 30) Then
             If _max = False Then

@@ -145,7 +145,7 @@ Public Class Application
         If (e.X > Width - 10 - 20 And e.X < Width - 10) And (e.Y > 3 And e.Y < 30) Then
             ' Removing the window from its parent closes it. Exit Sub stops any further use of the
             ' window.
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
             Exit Sub
         End If
 

@@ -119,7 +119,7 @@ Public Class Application
     Private Sub Window1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
 
         If (e.X > Width - 10 - 20 And e.X < Width - 10) And (e.Y > 3 And e.Y < 30) Then
-            Me.Parent.Controls.Remove(Me)
+            Me.Parent?.Controls.Remove(Me)
             Exit Sub
         End If
 
