@@ -16,5 +16,14 @@ rm -rf .test && cp -r out .test && rm -rf .test/Desktop .test/bin/kernel.xml
 cp -n tests/bin/* .test/bin/
 runner=$(dotnet nuget locals global-packages -l | sed 's/^[^/]*//')xunit.runner.console/2.9.3/tools/net472/xunit.console.exe
 export MONO_IOMAP=all
-timeout 900 xvfb-run -a -s "-screen 0 480x640x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -notrait Screen=Small
-timeout 900 xvfb-run -a -s "-screen 0 240x320x24" mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none -trait Screen=Small
+# on_screen N SIZE TRAIT-FILTER: the tests on an Xvfb screen of their own
+on_screen() {
+  Xvfb ":$1" -screen 0 "$2" -nolisten tcp >/dev/null 2>&1 & local server=$!
+  for _ in $(seq 100); do [ -e "/tmp/.X11-unix/X$1" ] && break; sleep 0.1; done
+  local rc=0
+  DISPLAY=":$1" timeout 900 mono "$runner" .test/bin/SimpleOS.Tests.dll -noshadow -parallel none "${@:3}" || rc=$?
+  kill "$server"
+  return $rc
+}
+on_screen 91 480x640x24 -notrait Screen=Small
+on_screen 95 240x320x24 -trait Screen=Small
