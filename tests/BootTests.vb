@@ -4,6 +4,7 @@ Public Class BootTests
         Reset()
         Dim files = Directory.GetFiles(Root & "/Desktop")
         Boot(Sub(k)
+                 Assert.Equal(New Size(480, 640), CType(Core("backgroundImage"), Image).Size)
                  Assert.Single(k.Controls.OfType(Of Start)())
                  Assert.Single(k.Controls.OfType(Of TaskBar1)())
                  Assert.Single(k.Controls.OfType(Of WelcomeForm)())
@@ -11,7 +12,7 @@ Public Class BootTests
                  Assert.Equal(files.Length + 1, icons.Count)
                  For Each f In files
                      Dim r = Row(f)
-                     Assert.True(icons.Any(Function(i) i.Location = New Point(r("X"), r("Y"))), f & " " & String.Join(";", icons.Select(Function(i) Part(i, "_Text") & i.Location.ToString())) & " pointer " & Control.MousePosition.ToString())
+                     Assert.Contains(icons, Function(i) CStr(Part(i, "_Text")) = Path.GetFileNameWithoutExtension(f) And i.Location = New Point(r("X"), r("Y")))
                  Next
                  Assert.Equal(New Point(480 - 84, 640 - k.myStart.Height - 84), icons.Last().Location)
              End Sub)
