@@ -63,7 +63,6 @@ Module Shell
                                                      If Application.OpenForms.Count > 0 Then Application.Exit()
                                                  End Sub
                         AddHandler closer.Tick, Sub() CloseMessages()
-                        Application.DoEvents()
                         kernel.kernel.Main()
                         closer.Stop()
                         If failure IsNot Nothing Then Throw failure
