@@ -39,13 +39,15 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub WordWindowOpensCentredAfterNamingItsSettings()
+    Sub WordWindowOpensCentredWithNoMessage()
         Reset()
         Boot(Sub(k)
                  Open(k, "Word")
-                 Assert.Contains("Word64", Messages)
+                 Assert.Empty(Messages)
                  Dim word = k.Controls.OfType(Of Word.Application)().Single()
+                 Assert.Equal("Word64", word.Name)
                  Assert.Equal(New Rectangle(60, 120, 360, 400), word.Bounds)
+                 Assert.Equal(400 - CType(Part(word, "myTitleBar"), Control).Height - 4, CType(Part(word, "myTextBox"), Control).Height)
                  MaximizeRestoreClose(k, word, 360, 400)
              End Sub)
     End Sub
@@ -55,8 +57,18 @@ Public Class WindowTests
         Reset()
         Boot(Sub(k)
                  Open(k, "Word")
-                 Assert.Contains("Word32", Messages)
-                 Assert.Single(k.Controls.OfType(Of Word.Application)())
+                 Assert.Equal("Word32", k.Controls.OfType(Of Word.Application)().Single().Name)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub NewIconWindowAndRightMenuBuildWithTheirPictures()
+        Reset()
+        Boot(Sub(k)
+                 Dim window As New CreateNewIcon(240, 200, "Name")
+                 Assert.Same(window, CType(Part(window, "Picture1"), Control).Parent)
+                 Dim menu As New RightMenu1()
+                 Assert.Same(menu, CType(Part(menu, "Picture1"), Control).Parent)
              End Sub)
     End Sub
 

@@ -42,6 +42,7 @@ Public Class DropMenu1
         ' A failing step is skipped, and count and CTop still advance.
         On Error Resume Next
         ReDim Preserve lblDynamic(count)
+        If count > UBound(Select_Index) Then ReDim Preserve Select_Index(count)
         lblDynamic(count) = New Label
         lblDynamic(count).Font = New Font("Arial", 5, FontStyle.Regular)
         lblDynamic(count).Location = New Point(1, CTop + 1)
@@ -54,7 +55,7 @@ Public Class DropMenu1
     
     Private Sub DropMenu1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ' Row under the pointer is e.Y \ Image3.Height. With 20-pixel rows, y = 45 gives row 2.
-        ' Select_Index holds 21 entries, 0 to 20.
+        ' Select_Index holds at least 21 entries, and one for each item added.
         img_load = Select_Index(e.Y \ Image3.Height) + ".xml"
 
         var_y = e.Y
@@ -67,7 +68,9 @@ Public Class DropMenu1
     Private Sub DropMenu1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
 
 
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(_rgb1(0), _rgb2(0), _rgb3(0))), 0, 0, Me.Width - 1, Me.Height - 1)
+        Using border As New Pen(Color.FromArgb(_rgb1(0), _rgb2(0), _rgb3(0)))
+            e.Graphics.DrawRectangle(border, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
 
     End Sub
     

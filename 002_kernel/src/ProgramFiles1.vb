@@ -65,6 +65,7 @@ Private m_bitmap As Bitmap
         Dim di As DirectoryInfo
         Dim fDate As String, fSize As String
         Dim brush As New SolidBrush(Color.Black)
+        Dim rowFont As New Font("Tahoma", 5, FontStyle.Regular)
         Try
 
             For Each di In dir.GetDirectories
@@ -74,10 +75,11 @@ Private m_bitmap As Bitmap
                 ReDim Preserve DirIcons(y)
                 DirIcons(y) = New Icon(asm.GetManifestResourceStream("SimpleOS.13.ico"))
                 e.Graphics.DrawIcon(DirIcons(y), 10, fpos)
+                DirIcons(y).Dispose()
                 ' The arrow sits 10 pixels in from the right edge, so it follows the control
                 ' width.
                 e.Graphics.DrawImage(Image1, New Rectangle(Me.Width - Image1.Width - 10, fpos + 8, Image1.Width, Image1.Height), 0, 0, Image1.Width, Image1.Height, GraphicsUnit.Pixel, m_mattr)
-                e.Graphics.DrawString(di.Name, New Font("Tahoma", 5, FontStyle.Regular), brush, 60, fpos + 8)
+                e.Graphics.DrawString(di.Name, rowFont, brush, 60, fpos + 8)
                 ' Row spacing example: the third row starts at 10 + 2 * 35 = 80.
                 fpos = fpos + 35
                 y = y + 1
@@ -90,11 +92,14 @@ Private m_bitmap As Bitmap
                 ReDim Preserve FileIcons(y)
                 FileIcons(y) = New Icon(asm.GetManifestResourceStream("SimpleOS.14.ico"))
                 e.Graphics.DrawIcon(FileIcons(y), 10, fpos)
-                e.Graphics.DrawString(fi.Name, New Font("Tahoma", 5, FontStyle.Regular), brush, 60, fpos + 8)
+                FileIcons(y).Dispose()
+                e.Graphics.DrawString(fi.Name, rowFont, brush, 60, fpos + 8)
                 fpos = fpos + 35
                 y = y + 1
             Next
         Catch ex As Exception
         End Try
+        brush.Dispose()
+        rowFont.Dispose()
     End Sub
 End Class

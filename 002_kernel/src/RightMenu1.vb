@@ -47,7 +47,9 @@ Public Class RightMenu1
         lblDynamic(_int).ForeColor = Color.White
     End Sub
     Private Sub DropMenu1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        e.Graphics.DrawRectangle(New Drawing.Pen(Color.FromArgb(135, 156, 182)), 0, 0, Me.Width - 1, Me.Height - 1)
+        Using border As New Drawing.Pen(Color.FromArgb(135, 156, 182))
+            e.Graphics.DrawRectangle(border, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
     End Sub
     Public Sub Minimize()
         ' Collapsed height is CORE._yy(10). Maximize restores CTop, the total height of all items.
@@ -57,7 +59,7 @@ Public Class RightMenu1
     End Sub
     Public Sub Maximize()
         Me.Height = CTop
-        Press = True
+        Press = False
         Me.Invalidate()
     End Sub
     ''' <summary>
@@ -77,5 +79,6 @@ Public Class RightMenu1
         Picture1.Location = New System.Drawing.Point(CORE._y(10) - Image3.Width, 0)
         Picture1.Size = New System.Drawing.Size(Image3.Width, Image3.Height)
         Picture1.Image = Image3
+        Me.Controls.Add(Picture1)
     End Sub
 End Class

@@ -188,13 +188,11 @@ Public Class kernel
             lblMouseXY.Text = "Program Files: mouse x=" & x.ToString & ", y=" & y.ToString
         ElseIf ctrl = "PNL" Then
             lblMouseXY.Text = "Start Move: mouse x=" & x.ToString & ", y=" & y.ToString
-            ' _X and _Y still hold the previous message's point here, because they are only
-            ' updated at the end of this method.
-            If _X > CORE._x(2) And _X < CORE._xx(2) And _Y > CORE._y(2) And _Y < CORE._yy(2) Then
+            If x > CORE._x(2) And x < CORE._xx(2) And y > CORE._y(2) And y < CORE._yy(2) Then
                 Me.Controls.Add(myProgramFiles)
                 myProgramFiles.BringToFront()
                 myProgramFiles.Location = New Point(145, CORE.ScreenY - myProgramFiles.Height - 30)
-            ElseIf _X < 135 Then
+            ElseIf x < 135 Then
                 Me.Controls.Remove(myProgramFiles)
             End If
         End If
@@ -293,7 +291,7 @@ Public Class kernel
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-
+            oPath?.Close()
         End Try
         Return InputValue
     End Function

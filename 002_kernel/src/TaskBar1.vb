@@ -27,7 +27,7 @@ Public Class TaskBar1
         Me.Height = Image1.Height
     End Sub
 
-    Private Sub TaskBar1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub TaskBar1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove, Picture1.MouseMove
         _X = e.X : _Y = e.Y
 
 

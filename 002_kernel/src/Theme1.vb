@@ -108,11 +108,15 @@ Public Class Theme1
     Private Sub Theme1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' If the preview image is missing, it is skipped and the frame is still drawn.
         On Error Resume Next
-        e.Graphics.DrawImage(New Bitmap(AppPath & "/Art/" & img_load.Replace(".xml", "") & ".gif"), 10, 70)
+        Dim preview As New Bitmap(AppPath & "/Art/" & img_load.Replace(".xml", "") & ".gif")
+        e.Graphics.DrawImage(preview, 10, 70)
+        preview.Dispose()
 
         ' The frame is drawn after the preview so that it lies over it.
         e.Graphics.DrawImage(Image0, New Rectangle(0, myTitleBar.Height, Image0.Width, Image0.Height), 0, 0, Image0.Width, Image0.Height, GraphicsUnit.Pixel, m_mattr)
-        e.Graphics.DrawRectangle(New Pen(Color.Blue), 0, 0, Width - 1, Height - 1)
+        Dim border As New Pen(Color.Blue)
+        e.Graphics.DrawRectangle(border, 0, 0, Width - 1, Height - 1)
+        border.Dispose()
     End Sub
 
 End Class

@@ -67,6 +67,8 @@ Public Class TitleBar1
         If key = True Then
             e.Graphics.DrawImage(Image(3), 5, 4)
         End If
-        e.Graphics.DrawString(text1, New System.Drawing.Font("Tahoma", 7, Drawing.FontStyle.Bold), New Drawing.SolidBrush(System.Drawing.Color.White), 10, 2)
+        Using titleFont As New System.Drawing.Font("Tahoma", 7, Drawing.FontStyle.Bold), titleBrush As New Drawing.SolidBrush(System.Drawing.Color.White)
+            e.Graphics.DrawString(text1, titleFont, titleBrush, 10, 2)
+        End Using
     End Sub
 End Class

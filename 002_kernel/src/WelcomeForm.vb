@@ -70,6 +70,7 @@ Public Class WelcomeForm
         ' Width leaves 40 pixels left of the picture and 20 to its right.
         Size = New Size(img.Width + 60, img.Height + myTitleBar.Height + 3)
         myTitleBar.Width = Width
+        Me.ResumeLayout(False)
     End Sub
 
     Private WithEvents myTitleBar As TitleBar1
@@ -84,8 +85,10 @@ Public Class WelcomeForm
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        e.Graphics.FillRectangle(New SolidBrush(Color.Black),
-         1, myTitleBar.Height, Width - 2, Height - 1)
+        Using fill As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(fill,
+             1, myTitleBar.Height, Width - 2, Height - 1)
+        End Using
     End Sub
 
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click

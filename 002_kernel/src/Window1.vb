@@ -106,7 +106,9 @@ Public Class Window1
         Me.Picture1.Width = Me.Width - 2
         Me.Scroll1.Location = New Point(Me.Width - Image(5).Width - 1, Me.Picture1.Height + myTitleBar.Height)
         Me.Scroll1.Height = Me.Height - Me.Picture1.Height - myTitleBar.Height - 1
-        e.Graphics.DrawRectangle(New Pen(Color.Blue), 0, 0, Me.Width - 1, Me.Height - 1)
+        Using border As New Pen(Color.Blue)
+            e.Graphics.DrawRectangle(border, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
 
     End Sub
    
@@ -122,14 +124,21 @@ Public Class Window1
         e.Graphics.DrawImage(p7, 0, Image(0).Height + Image(1).Height)
         e.Graphics.DrawImage(Image(3), New Rectangle(Picture1.Width - Image(3).Width - 10, Image(0).Height + Image(1).Height + 2, Image(3).Width, Image(3).Height), 0, 0, Image(3).Width, Image(3).Height, GraphicsUnit.Pixel, _transparency)
         ' White field and its frame use the same rectangle, behind the text box.
-        e.Graphics.FillRectangle(New SolidBrush(Color.White), Image(2).Width, Image(0).Height + Image(1).Height + 2, Width - Image(2).Width - Image(3).Width - 15, _yy(9))
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(_rgb1(0), _rgb2(0), _rgb3(0))), Image(2).Width, Image(0).Height + Image(1).Height + 2, Width - Image(2).Width - Image(3).Width - 15, _yy(9))
+        Using field As New SolidBrush(Color.White), frame As New Pen(Color.FromArgb(_rgb1(0), _rgb2(0), _rgb3(0)))
+            e.Graphics.FillRectangle(field, Image(2).Width, Image(0).Height + Image(1).Height + 2, Width - Image(2).Width - Image(3).Width - 15, _yy(9))
+            e.Graphics.DrawRectangle(frame, Image(2).Width, Image(0).Height + Image(1).Height + 2, Width - Image(2).Width - Image(3).Width - 15, _yy(9))
+        End Using
+        p7.Dispose()
     End Sub
 
     Private Sub Scroll1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Scroll1.Paint
-        e.Graphics.DrawImage(New Bitmap(img_frm(8)), 2, 1)
+        Using arrow As New Bitmap(img_frm(8))
+            e.Graphics.DrawImage(arrow, 2, 1)
+        End Using
         ' The bottom arrow sits 18 pixels above the bottom of the strip.
-        e.Graphics.DrawImage(New Bitmap(img_frm(9)), 2, Scroll1.Height - 18)
+        Using arrow As New Bitmap(img_frm(9))
+            e.Graphics.DrawImage(arrow, 2, Scroll1.Height - 18)
+        End Using
     End Sub
 
 

@@ -79,7 +79,7 @@ Module CORE
 
         'Zamiana OFF w XML
         SettingsDataset.Tables("XML").Rows(0).Item("Welcome") = 0
-        SettingsDataset.WriteXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\kernel.xml")
+        If SettingsDataset.Tables.Contains("XML") Then SettingsDataset.WriteXml(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\kernel.xml")
 
 
         SettingsDataset = New DataSet

@@ -180,7 +180,9 @@ Public Class Application
 
     Private Sub Me_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' Width-1 and Height-1 keep the 1 px border inside the control.
-        e.Graphics.DrawRectangle(New Pen(Color.Blue), 0, 0, Width - 1, Height - 1)
+        Using border As New Pen(Color.Blue)
+            e.Graphics.DrawRectangle(border, 0, 0, Width - 1, Height - 1)
+        End Using
     End Sub
 
     Private Sub Picture1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Picture1.Paint

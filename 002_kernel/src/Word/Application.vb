@@ -66,7 +66,7 @@ Public Class Application
         myTextBox = New TextBox(_txt)
         ' Places the text box 4 px below the title bar and the first two toolbar images.
         myTextBox.Location = New Point(2, myTitleBar.Height + Image(0).Height + Image(1).Height + 4)
-        myTextBox.Size = New Size(Width - 4, Width - myTitleBar.Height - 4)
+        myTextBox.Size = New Size(Width - 4, Height - myTitleBar.Height - 4)
         Controls.Add(myTextBox)
 
         Picture1 = New System.Windows.Forms.PictureBox()
@@ -94,7 +94,6 @@ Public Class Application
     Public Sub ReadXY()
         On Error Resume Next
         CORE.SettingsDataset = New DataSet
-        MsgBox(Name)
         CORE.SettingsDataset.ReadXml(AppPath & "\Applications\" & Name & ".xml")
         Dim i As Integer
         Dim r As New Regex(",")
@@ -154,7 +153,9 @@ Public Class Application
         Picture1.Width = Width - 2
         Scroll1.Location = New Point(Width - Image(5).Width - 1, Picture1.Height + myTitleBar.Height)
         Scroll1.Height = Height - Picture1.Height - myTitleBar.Height - 1
-        e.Graphics.DrawRectangle(New Pen(Color.Blue), 0, 0, Width - 1, Height - 1)
+        Using border As New Pen(Color.Blue)
+            e.Graphics.DrawRectangle(border, 0, 0, Width - 1, Height - 1)
+        End Using
     End Sub
 
     ''' <summary>
@@ -170,6 +171,7 @@ Public Class Application
 
         e.Graphics.DrawImage(img, 0, Image(0).Height)
         e.Graphics.DrawImage(img, 0, Image(0).Height + Image(1).Height)
+        img.Dispose()
     End Sub
 
 
@@ -180,8 +182,12 @@ Public Class Application
     Private Sub Scroll1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Scroll1.Paint
         Const _x As Integer = 2
 
-        e.Graphics.DrawImage(New Bitmap(CORE.img_frm(8)), _x, 1)
-        e.Graphics.DrawImage(New Bitmap(CORE.img_frm(9)), _x, Scroll1.Height - 18)
+        Using arrow As New Bitmap(CORE.img_frm(8))
+            e.Graphics.DrawImage(arrow, _x, 1)
+        End Using
+        Using arrow As New Bitmap(CORE.img_frm(9))
+            e.Graphics.DrawImage(arrow, _x, Scroll1.Height - 18)
+        End Using
 
     End Sub
 End Class
