@@ -24,7 +24,7 @@ Public Class DesktopTests
     <Fact>
     Sub TaskManagerListsProcessesWithTheirDetailsAndRefreshes()
         Reset()
-        Dim first = Process.Start("sleep", "60"), second As Process = Nothing
+        Dim first = Process.Start("sleep", "60"), second As Process = Nothing, churn As Process = Nothing
         Try
             Boot(Sub(k)
                      Dim menu = CType(Part(k, "m_menu"), ContextMenu)
@@ -49,13 +49,18 @@ Public Class DesktopTests
                      Assert.Equal("Thread Count: 1", CType(Part(manager, "lblThreadCount"), Label).Text)
                      Assert.Matches("^Base Address: [1-9][0-9]*$", CType(Part(manager, "lblBaseAddress"), Label).Text)
                      second = Process.Start("sleep", "60")
-                     CType(Part(manager, "cmdRefresh"), Button).PerformClick()
+                     ' Short processes start and end while the list is read: those gone by then are left out.
+                     churn = Process.Start("sh", "-c 'while :; do /bin/true; done'")
+                     For i = 1 To 20
+                         CType(Part(manager, "cmdRefresh"), Button).PerformClick()
+                     Next
                      Assert.Equal(2, sleeping().Count)
                      MaximizeRestoreClose(k, manager, 300, 400)
                  End Sub)
         Finally
             first.Kill()
             If second IsNot Nothing Then second.Kill()
+            If churn IsNot Nothing Then churn.Kill()
         End Try
     End Sub
 

@@ -11,7 +11,12 @@ Namespace ToolHelp
             Dim list As New List(Of Process)
             For Each p As Diagnostics.Process In Diagnostics.Process.GetProcesses()
                 Dim item As New Process
-                item.name = p.ProcessName
+                Try
+                    item.name = p.ProcessName
+                Catch ex As InvalidOperationException
+                    ' The process has ended since the snapshot was taken: it no longer runs.
+                    Continue For
+                End Try
                 Try
                     item.ThreadCount = p.Threads.Count
                     item.BaseAddess = p.MainModule.BaseAddress.ToInt64()
