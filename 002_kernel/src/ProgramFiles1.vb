@@ -49,7 +49,7 @@ Private m_bitmap As Bitmap
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         Dim tempMsg As Microsoft.WindowsCE.Forms.Message = _
             Microsoft.WindowsCE.Forms.Message.Create(Me.hwndMsgWindow, _
-            1028, New IntPtr(e.X), New IntPtr(e.Y))
+            myMessageWindowClass.WM_RUN2UPDATE, New IntPtr(e.X), New IntPtr(e.Y))
             Microsoft.WindowsCE.Forms.MessageWindow.SendMessage(tempMsg)
             MyBase.OnMouseMove(e)
     End Sub

@@ -53,7 +53,7 @@ Public Class Run1
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         Dim tempMsg As Microsoft.WindowsCE.Forms.Message = _
             Microsoft.WindowsCE.Forms.Message.Create(Me.hwndMsgWindow, _
-            1027, New IntPtr(e.X), New IntPtr(e.Y))
+            myMessageWindowClass.WM_RUNUPDATE, New IntPtr(e.X), New IntPtr(e.Y))
         Microsoft.WindowsCE.Forms.MessageWindow.SendMessage(tempMsg)
         MyBase.OnMouseMove(e)
     End Sub

@@ -346,7 +346,7 @@ Public Class StartMenu1
         ' Message 1026 is WM_USER + 2. SendMessage is synchronous, so the message window handles
         ' the coordinates before the base OnMouseMove runs.
         Dim myMessage As Message = Message.Create(hwndMsgWindow, _
-                1026, New IntPtr(e.X), New IntPtr(e.Y))
+                myMessageWindowClass.WM_PNLUPDATE, New IntPtr(e.X), New IntPtr(e.Y))
         MessageWindow.SendMessage(myMessage)
         MyBase.OnMouseMove(e)
     End Sub
