@@ -69,7 +69,7 @@ Private m_bitmap As Bitmap
         Try
 
             For Each di In dir.GetDirectories
-                fDate = Convert.ToDateTime(di.CreationTime).ToString("MMM dd hh:mm")
+                fDate = di.CreationTime.ToString("MMM dd hh:mm")
                 ' Each paint regrows the icon array one entry per folder. Nothing is kept between
                 ' paints.
                 ReDim Preserve DirIcons(y)
@@ -87,7 +87,7 @@ Private m_bitmap As Bitmap
             ' fpos carries on, so files start below the last folder. Only the icon index restarts.
             y = 0
             For Each fi In dir.GetFiles
-                fDate = Convert.ToDateTime(fi.CreationTime).ToString("MMM dd hh:mm")
+                fDate = fi.CreationTime.ToString("MMM dd hh:mm")
                 fSize = fi.Length.ToString()
                 ReDim Preserve FileIcons(y)
                 FileIcons(y) = New Icon(asm.GetManifestResourceStream("SimpleOS.14.ico"))

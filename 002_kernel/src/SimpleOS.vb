@@ -173,7 +173,7 @@ Public Class kernel
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The wallpaper is drawn at its own pixel size, not stretched to the form.
-        e.Graphics.DrawImage(CORE.backgroundImage, New Rectangle(0, 0, CType(CORE.backgroundImage.Width, Integer), CType(CORE.backgroundImage.Height, Integer)), 0, 0, CType(CORE.backgroundImage.Width, Integer), CType(CORE.backgroundImage.Height, Integer), GraphicsUnit.Pixel, CORE.m_mattr)
+        e.Graphics.DrawImage(CORE.backgroundImage, New Rectangle(0, 0, CORE.backgroundImage.Width, CORE.backgroundImage.Height), 0, 0, CORE.backgroundImage.Width, CORE.backgroundImage.Height, GraphicsUnit.Pixel, CORE.m_mattr)
     End Sub 'OnPaint
     Shared Sub Main()
         System.Windows.Forms.Application.Run(My.Forms.kernel)

@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 Module CORE
 
 #Region "Dll"
-    Public asm As Reflection.Assembly = asm.GetExecutingAssembly
+    Public asm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
     ''' <summary>
     ''' Points one folder above the executable's folder. Skin, art and icon paths below are resolved
     ''' from here.
