@@ -28,7 +28,6 @@ Public Class Form2
         lblDev.Top = Screen.PrimaryScreen.Bounds.Height - 15
         Dim a As New DataSet
         Dim i As String
-        Dim s As String
         a.ReadXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")  ' open config file
         i = a.Tables("XML").Rows(0).Item("Skin") ' get skin name
         ' And binds tighter than Or, so this matches a small screen in either orientation, such as
@@ -43,10 +42,7 @@ Public Class Form2
 
             End If
         End If
-        s = GetDirectoryName(GetExecutingAssembly().Location) & "\bin\kernel.exe"
-        Dim ss As String = ""
-        Dim abt(128) As Byte
-        CreateProcess(s, ss, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, abt, pi)
+        CreateProcess(GetDirectoryName(GetExecutingAssembly().Location) & "\bin\kernel.exe", "", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
 
     End Sub
     Dim _Count As Integer = 0

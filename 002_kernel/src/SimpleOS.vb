@@ -66,13 +66,11 @@ Public Class kernel
             ' filled ico slots stay contiguous. ico holds indexes 0 to 100, so an assignment past
             ' 101 icons throws and is swallowed too.
             Try
-                Dim NewString As String
                 IconDataset = New DataSet
                 IconDataset.ReadXml(CORE.AppPath & "\Desktop\" & file.Name)
                 ' The icon text is the file name without ".xml". iconClick and OnMouseMove rebuild
                 ' the path by appending ".xml" to CORE.IconText.
-                NewString = file.Name.Replace(".xml", "")
-                ico(i) = New Icon1(i, IconDataset.Tables("XML").Rows(0).Item("Icon"), NewString, IconDataset.Tables("XML").Rows(0).Item("Key"))
+                ico(i) = New Icon1(i, IconDataset.Tables("XML").Rows(0).Item("Icon"), file.Name.Replace(".xml", ""), IconDataset.Tables("XML").Rows(0).Item("Key"))
                 ico(i).Location = New Point(IconDataset.Tables("XML").Rows(0).Item("X"), IconDataset.Tables("XML").Rows(0).Item("Y"))
                 AddHandler ico(i).MouseMove, AddressOf iconMove
                 AddHandler ico(i).DoubleClick, AddressOf iconClick
@@ -249,9 +247,7 @@ Public Class kernel
             If _X > CORE._x(0) And _X < CORE._xx(0) And _Y > CORE._y(0) And _Y < CORE._yy(0) Then
                 System.Windows.Forms.Application.Exit()
             ElseIf _X > CORE._x(1) And _X < CORE._xx(1) And _Y > CORE._y(1) And _Y < CORE._yy(1) Then
-                Dim params2 As String = ""
-                Dim params As String = CORE.AppPath & "\bin\psShutXP.exe"
-                CORE.CreateProcess(params, params2, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
+                CORE.CreateProcess(CORE.AppPath & "\bin\psShutXP.exe", "", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
 
             ElseIf _X > CORE._x(3) And _X < CORE._xx(3) And _Y > CORE._y(3) And _Y < CORE._yy(3) Then
                 Me.Controls.Add(myRun)
@@ -284,9 +280,8 @@ Public Class kernel
         Dim InputValue As String = ""
 
         Dim oPath As RegistryKey
-        Dim o2 As RegistryKey = Registry.CurrentUser
         Try
-            oPath = o2.OpenSubKey(Key)
+            oPath = Registry.CurrentUser.OpenSubKey(Key)
             InputValue = oPath.GetValue(ValueName)
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -42,13 +42,12 @@ Public Class Theme1
         Controls.Add(myDropMenu)
 
         Dim di As New IO.DirectoryInfo(AppPath & "\Art")
-        Dim aryFi As IO.FileInfo() = di.GetFiles()
         Dim fi As IO.FileInfo
 
 
         ' Any file whose name contains ".xml" becomes an entry without that text. i keeps
         ' Select_Index in step with the order items are added.
-        For Each fi In aryFi
+        For Each fi In di.GetFiles()
             If InStr(fi.Name, ".xml") Then
                 Dim temp As String = fi.Name.Replace(".xml", "")
                 myDropMenu.AddItem(temp)

@@ -41,11 +41,9 @@ namespace reboot
 		{
 			ProcessInfo ProInfo = new ProcessInfo();
 			String ProcessPath;
-			String CommandLine;
 			// Resolves to SimpleOS.exe in the parent of the folder this launcher runs from.
 			ProcessPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + "\\..\\\\SimpleOS.exe";
-			CommandLine = "";
-			CreateProcess(ProcessPath, CommandLine, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, new byte[129], ProInfo);
+			CreateProcess(ProcessPath, "", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, new byte[129], ProInfo);
 			// Exits at once without waiting for the started shell.
 			Application.Exit();
 		}
