@@ -54,7 +54,7 @@ Private m_bitmap As Bitmap
             MyBase.OnMouseMove(e)
     End Sub
 
-    Private Sub StartMenu2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub ProgramFiles1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim y As Integer = 0, fpos As Integer = 10
         Dim sFileInfo As String
         e.Graphics.DrawImage(m_bitmap, ClientRectangle(), New Rectangle(0, 0, m_bitmap.Width, m_bitmap.Height), GraphicsUnit.Pixel)

@@ -46,7 +46,7 @@ Public Class RightMenu1
         lblDynamic(_int).BackColor = Color.DarkBlue
         lblDynamic(_int).ForeColor = Color.White
     End Sub
-    Private Sub DropMenu1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub RightMenu1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Using border As New Drawing.Pen(Color.FromArgb(135, 156, 182))
             e.Graphics.DrawRectangle(border, 0, 0, Me.Width - 1, Me.Height - 1)
         End Using

@@ -31,7 +31,7 @@ Public Class TextBox
         Return TextBox1.Text
 
     End Function
-    Private Sub Start_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub TextBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' Width + 4 covers the 2 pixels lost at each side. The inner width tracks this control on
         ' every paint.
         TextBox1.Size = New Size(Width + 4, 13)

@@ -59,7 +59,7 @@ Public Class Theme1
 
     End Sub
 
-    Private Sub Theme1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
+    Private Sub myTitleBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
 
         If (e.X > Me.Width - 10 - 20 And e.X < Me.Width - 10) And (e.Y > 3 And e.Y < 30) Then
             Me.Parent?.Controls.Remove(Me)
@@ -72,7 +72,7 @@ Public Class Theme1
     ''' Mouse movement over the body acts as a click: it collapses the menu and raises the window
     ''' first.
     ''' </summary>
-    Private Sub Theme1_MouseMove1(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub Theme1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
 
         myDropMenu.Minimize()
         BringToFront()

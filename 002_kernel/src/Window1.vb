@@ -101,7 +101,7 @@ Public Class Window1
         BringToFront()
     End Sub
 
-    Private Sub Start_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub Window1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' Layout follows Width and Height here, so a size change takes effect on the next paint.
         Me.Picture1.Width = Me.Width - 2
         Me.Scroll1.Location = New Point(Me.Width - Image(5).Width - 1, Me.Picture1.Height + myTitleBar.Height)

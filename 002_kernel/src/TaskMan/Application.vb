@@ -140,7 +140,7 @@ Public Class Application
     ''' The title bar's mouse move acts as its click. The close zone is strictly between Width-30
     ''' and Width-10, with Y between 3 and 30. For a width of 240, that is 210&lt;X&lt;230.
     ''' </summary>
-    Private Sub Window1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
+    Private Sub myTitleBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
 
         If (e.X > Width - 10 - 20 And e.X < Width - 10) And (e.Y > 3 And e.Y < 30) Then
             ' Removing the window from its parent closes it. Exit Sub stops any further use of the
@@ -174,7 +174,7 @@ Public Class Application
 
     End Sub
 
-    Private Sub Window1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click
+    Private Sub Application_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click
         BringToFront()
     End Sub
 

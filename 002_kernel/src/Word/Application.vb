@@ -115,7 +115,7 @@ Public Class Application
     ''' <summary>
     ''' Uses the same close and maximize hit zones as the task manager window.
     ''' </summary>
-    Private Sub Window1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
+    Private Sub myTitleBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myTitleBar.MouseMove
 
         If (e.X > Width - 10 - 20 And e.X < Width - 10) And (e.Y > 3 And e.Y < 30) Then
             Me.Parent?.Controls.Remove(Me)
@@ -141,7 +141,7 @@ Public Class Application
 
     End Sub
 
-    Private Sub Window1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click
+    Private Sub Application_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click
         BringToFront()
     End Sub
 
@@ -149,7 +149,7 @@ Public Class Application
     ''' Maximize and restore only change the window's size, so the toolbar width and scrollbar
     ''' position are redone on every paint.
     ''' </summary>
-    Private Sub Start_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub Application_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Picture1.Width = Width - 2
         Scroll1.Location = New Point(Width - Image(5).Width - 1, Picture1.Height + myTitleBar.Height)
         Scroll1.Height = Height - Picture1.Height - myTitleBar.Height - 1
