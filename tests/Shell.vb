@@ -13,7 +13,7 @@ Module Shell
     Sub Reset()
         Messages.Clear()
         ' As at a program's start: no icon pressed yet.
-        GetType(kernel.kernel).Assembly.GetType("kernel.CORE").GetField("IconArray").SetValue(Nothing, 0)
+        GetType(kernel.kernel).Assembly.GetType("kernel.CORE").GetField("IconIndex").SetValue(Nothing, 0)
         ' The pointer rests on the read-out at the top, where no icon or window of a test lies.
         Cursor.Position = New Point(Screen.PrimaryScreen.Bounds.Width - 60, 10)
         File.Copy(Source & "/kernel.xml", Root & "/bin/kernel.xml", True)

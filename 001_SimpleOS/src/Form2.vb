@@ -26,19 +26,19 @@ Public Class Form2
         ControlBox = False
         Menu = Nothing
         lblDev.Top = Screen.PrimaryScreen.Bounds.Height - 15
-        Dim a As New DataSet
-        Dim i As String
-        a.ReadXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")  ' open config file
-        i = a.Tables("XML").Rows(0).Item("Skin") ' get skin name
+        Dim settings As New DataSet
+        Dim skin As String
+        settings.ReadXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")  ' open config file
+        skin = settings.Tables("XML").Rows(0).Item("Skin") ' get skin name
         ' And binds tighter than Or, so this matches a small screen in either orientation, such as
         ' 240x320 or 320x240, but not 480x640.
         If Screen.PrimaryScreen.Bounds.Width < 400 And Screen.PrimaryScreen.Bounds.Height < 600 Or _
                 Screen.PrimaryScreen.Bounds.Height < 400 And Screen.PrimaryScreen.Bounds.Width < 600 Then
-            If InStr(i, "64") Then
+            If InStr(skin, "64") Then
                 ' This replaces every "64" in the name, not only the first.
-                i = i.Replace("64", "32")
-                a.Tables("XML").Rows(0).Item("Skin") = i
-                a.WriteXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")
+                skin = skin.Replace("64", "32")
+                settings.Tables("XML").Rows(0).Item("Skin") = skin
+                settings.WriteXml(GetDirectoryName(GetExecutingAssembly.Location) & "\bin\kernel.xml")
 
             End If
         End If

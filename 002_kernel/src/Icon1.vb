@@ -11,29 +11,29 @@ Public Class Icon1
 
     Private _Text As String
     Private _Key As String
-    Dim a As System.Drawing.Image
-    Private _Array As Integer
+    Dim Image1 As System.Drawing.Image
+    Private _Index As Integer
     Dim drawBrush As New System.Drawing.SolidBrush(System.Drawing.Color.Wheat)
 
 
     Public Sub New(ByVal num As Integer, ByVal ico As String, ByVal txt As String, ByVal key As String)
         Me.BackColor = System.Drawing.Color.Blue
-        a = New Bitmap(ico_load + ico + ".gif")
+        Image1 = New Bitmap(ico_load + ico + ".gif")
         ' 1.6 times the image size: a 32-pixel gif gives a 51 by 51 control.
-        Me.Width = a.Width * 1.6
-        Me.Height = a.Height * 1.6
+        Me.Width = Image1.Width * 1.6
+        Me.Height = Image1.Height * 1.6
         _Key = key
         _Text = txt
-        _Array = num
+        _Index = num
         ' ReDim without Preserve resets IconText to num + 1 empty entries. Earlier icon texts are
         ' lost.
-        ReDim IconText(_Array)
+        ReDim IconText(_Index)
     End Sub
 
     Private Sub Icon1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
-        IconArray = _Array
+        IconIndex = _Index
         IconKey = _Key
-        IconText(_Array) = _Text
+        IconText(_Index) = _Text
     End Sub
 
     Private Sub DesktopIcon_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
@@ -42,16 +42,16 @@ Public Class Icon1
         ' with the desktop.
         e.Graphics.DrawImage(CORE.backgroundImage, -Location.X, 0 - Location.Y)
 
-        e.Graphics.DrawImage(a, New Rectangle(10, 0, a.Width, a.Height), 0, 0, a.Width, a.Height, GraphicsUnit.Pixel, m_mattr)
+        e.Graphics.DrawImage(Image1, New Rectangle(10, 0, Image1.Width, Image1.Height), 0, 0, Image1.Width, Image1.Height, GraphicsUnit.Pixel, m_mattr)
 
-        Dim Kord As Integer
+        Dim textLeft As Integer
         ' Label indent: 20 px under 5 characters, 10 px for 5 to 7, otherwise 0.
         If _Text.Length < 5 Then
-            Kord = 20
+            textLeft = 20
         ElseIf _Text.Length < 8 Then
-            Kord = 10
+            textLeft = 10
         End If
-        e.Graphics.DrawString(_Text, FontSize, drawBrush, Kord, a.Height + 1)
+        e.Graphics.DrawString(_Text, SkinFont, drawBrush, textLeft, Image1.Height + 1)
     End Sub
 
 End Class

@@ -155,7 +155,7 @@ Public Class kernel
         ds = New DataSet
         ' Any other icon starts the program named by the URL and Shell columns of its settings
         ' file.
-        ds.ReadXml(CORE.AppPath & "\Desktop\" & CORE.IconText(CORE.IconArray) & ".xml")
+        ds.ReadXml(CORE.AppPath & "\Desktop\" & CORE.IconText(CORE.IconIndex) & ".xml")
         Dim param As String = ds.Tables("XML").Rows(0).Item("URL")
         Dim param2 As String = ds.Tables("XML").Rows(0).Item("Shell")
         CORE.CreateProcess(param, param2, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
@@ -163,9 +163,9 @@ Public Class kernel
     Private Sub iconMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' A stylus moves only while it presses; a mouse that passes over an icon drags nothing.
         If e.Button = MouseButtons.None Then Exit Sub
-        ' This moves the icon at CORE.IconArray, not the sender, and centres it under the pointer.
+        ' This moves the icon at CORE.IconIndex, not the sender, and centres it under the pointer.
         ' For example, with a 64 wide icon and MousePosition.X 200, X becomes 168.
-        ico(CORE.IconArray).Location = New Point(MousePosition.X - ico(CORE.IconArray).Width / 2, MousePosition.Y - ico(CORE.IconArray).Height / 2)
+        ico(CORE.IconIndex).Location = New Point(MousePosition.X - ico(CORE.IconIndex).Width / 2, MousePosition.Y - ico(CORE.IconIndex).Height / 2)
     End Sub
     Private Sub picture_MouseDown(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub

@@ -49,9 +49,9 @@ Public Class Theme1
         ' Select_Index in step with the order items are added.
         For Each fi In di.GetFiles()
             If InStr(fi.Name, ".xml") Then
-                Dim temp As String = fi.Name.Replace(".xml", "")
-                myDropMenu.AddItem(temp)
-                myDropMenu.Select_Index(i) = temp
+                Dim skin As String = fi.Name.Replace(".xml", "")
+                myDropMenu.AddItem(skin)
+                myDropMenu.Select_Index(i) = skin
                 i = i + 1
             End If
         Next

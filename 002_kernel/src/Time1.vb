@@ -14,7 +14,7 @@ Public Class Time1
         ' Background offset as in Icon1. Now is converted to text in the current culture's default
         ' format.
         e.Graphics.DrawImage(CORE.backgroundImage, -Location.X, 0 - Location.Y)
-        e.Graphics.DrawString(Now, FontSize, New SolidBrush(Color.White), 0, 0)
+        e.Graphics.DrawString(Now, SkinFont, New SolidBrush(Color.White), 0, 0)
     End Sub
 
 End Class

@@ -4,12 +4,12 @@ Public Class TitleBar1
     Inherits Control
     Private TopBar As Image
     Private Image(3) As Image
-    Public valMouse As Boolean
+    Public pressed As Boolean
     Public x, max, min, key As Boolean
     Private keyboard As Boolean
     Public text1 As String
     Private Sub TitleBar1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
-        valMouse = True
+        pressed = True
         ' The keyboard button is drawn at x=5, so presses between x 5 and 20 count as hitting it.
         ' Each press flips the on-screen keyboard between on and off.
         If key = True And e.X > 5 And e.X < 20 Then
@@ -25,14 +25,14 @@ Public Class TitleBar1
     Private Sub TitleBar1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ' Dragging needs a press first (MouseUp ends it). It only works between x=20 and 80 px
         ' short of the right edge, so the keyboard and window buttons are left alone.
-        If valMouse = True And e.X > 20 And e.X < Me.Width - 80 Then
+        If pressed = True And e.X > 20 And e.X < Me.Width - 80 Then
             ' The X expression reduces to (pointer X - parent X) / 2, e.g. pointer 200 and parent
             ' 40 give 80. Y follows the pointer directly.
             Me.Parent.Location = New Point((Control.MousePosition.X - Me.Width) / 2 - ((Me.Parent.Location.X - Me.Width) / 2), Control.MousePosition.Y)
         End If
     End Sub
     Private Sub TitleBar1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        valMouse = False
+        pressed = False
     End Sub
     Public Sub New(ByVal _x As Boolean, ByVal _max As Boolean, ByVal _min As Boolean, ByVal _key As Boolean, Optional ByVal _txt As String = "")
         x = _x

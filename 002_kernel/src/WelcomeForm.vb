@@ -11,7 +11,7 @@ Public Class WelcomeForm
 
 
         Dim img As Bitmap
-        Dim constant As Integer
+        Dim rowSpacing As Integer
 
         ' cat.jpg is used when QVGA is False and cat2.jpg otherwise. Both are embedded resources
         ' named with the kernel prefix.
@@ -26,7 +26,7 @@ Public Class WelcomeForm
         myTitleBar = New TitleBar1(True, False, False, False, "Welcome to SimpleOS")
         ' Labels are spaced by a quarter of the image height. A height of 200 gives rows at 60,
         ' 100, 140 and 190.
-        constant = CInt(img.Height / 4)
+        rowSpacing = CInt(img.Height / 4)
 
         PictureBox1.BackColor = Color.Black
         ' The picture starts 40 pixels in, so labels at x 15 lie over its left side.
@@ -35,25 +35,25 @@ Public Class WelcomeForm
         Label1.BackColor = Color.Black
         Label1.Font = New Font("Tahoma", 8, FontStyle.Regular)
         Label1.ForeColor = Color.WhiteSmoke
-        Label1.Location = New Point(15, constant + 10)
+        Label1.Location = New Point(15, rowSpacing + 10)
         Label1.Size = New Size(103, 30)
         Label1.Text = "Register"
         Label2.BackColor = Color.Black
         Label2.Font = New Font("Tahoma", 8, FontStyle.Regular)
         Label2.ForeColor = Color.WhiteSmoke
-        Label2.Location = New Point(15, constant * 2)
+        Label2.Location = New Point(15, rowSpacing * 2)
         Label2.Size = New Size(70, 30)
         Label2.Text = "About"
         Label3.BackColor = Color.Black
         Label3.Font = New Font("Tahoma", 8, FontStyle.Regular)
         Label3.ForeColor = Color.WhiteSmoke
-        Label3.Location = New Point(15, constant * 3 - 10)
+        Label3.Location = New Point(15, rowSpacing * 3 - 10)
         Label3.Size = New Size(84, 30)
         Label3.Text = "Explore"
         Label4.BackColor = Color.Black
         Label4.Font = New Font("Tahoma", 8, FontStyle.Regular)
         Label4.ForeColor = Color.WhiteSmoke
-        Label4.Location = New Point(15, constant * 4 - 10)
+        Label4.Location = New Point(15, rowSpacing * 4 - 10)
         Label4.Size = New Size(70, 30)
         Label4.Text = "Help"
         BackColor = Color.White

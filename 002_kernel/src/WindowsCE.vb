@@ -29,7 +29,7 @@ Module CORE
             ByVal bArray() As Byte, _
             ByVal oProc As ProcessInfo) As Integer
 
-    Public IconArray As Integer, IconText() As String, IconUBound As Integer, IconKey As String
+    Public IconIndex As Integer, IconText() As String, IconUBound As Integer, IconKey As String
     Public QVGA As Boolean, OpenForm As String
 
     Public DesktopBitmap As String, backgroundImage As Image, ScreenY As Integer, ScreenX As Integer, SY As Integer
@@ -99,34 +99,34 @@ Module CORE
         ico_load = AppPath & SettingsDataset.Tables("XML").Rows(0).Item("icons")
 
 
-        FontSize = New Font("Tahoma", SettingsDataset.Tables("XML").Rows(0).Item("font"), FontStyle.Regular)
+        SkinFont = New Font("Tahoma", SettingsDataset.Tables("XML").Rows(0).Item("font"), FontStyle.Regular)
 
-        Dim os() As String
+        Dim parts() As String
 
         ' Each xy entry is x,xx,y,yy. For example, 10,50,20,80 sets _x=10, _xx=50, _y=20 and
         ' _yy=80.
         For w = 0 To 12
-            os = Reg.Split(SettingsDataset.Tables("XML").Rows(0).Item("xy" & w))
-            _x(w) = CInt(os(0))
-            _xx(w) = CInt(os(1))
-            _y(w) = CInt(os(2))
-            _yy(w) = CInt(os(3))
+            parts = Reg.Split(SettingsDataset.Tables("XML").Rows(0).Item("xy" & w))
+            _x(w) = CInt(parts(0))
+            _xx(w) = CInt(parts(1))
+            _y(w) = CInt(parts(2))
+            _yy(w) = CInt(parts(3))
         Next
 
         For w = 0 To 10
 
             ' Each rgb entry holds three comma-separated parts, stored in the three _rgb arrays.
-            os = Reg.Split(SettingsDataset.Tables("XML").Rows(0).Item("rgb" & w))
-            _rgb1(w) = CInt(os(0))
-            _rgb2(w) = CInt(os(1))
-            _rgb3(w) = CInt(os(2))
+            parts = Reg.Split(SettingsDataset.Tables("XML").Rows(0).Item("rgb" & w))
+            _rgb1(w) = CInt(parts(0))
+            _rgb2(w) = CInt(parts(1))
+            _rgb3(w) = CInt(parts(2))
 
         Next
 
     End Sub
 
     Public ico_load As String, SettingsDataset As DataSet, img_load As String, welcome1 As Integer
-    Public FontSize As Font
+    Public SkinFont As Font
 End Module
 
 <StructLayout(LayoutKind.Sequential)>

@@ -64,7 +64,7 @@ Public Class Application
         lstProcess = New ListBox
         lstProcess.Location = New Point(10, myTitleBar.Height + 5)
         lstProcess.Size = New Size(Width - 20, Height - myTitleBar.Height - 85)
-        lstProcess.Font = CORE.FontSize
+        lstProcess.Font = CORE.SkinFont
         Controls.Add(lstProcess)
 
         ' Bound directly to the process snapshot, so each list item is a ToolHelp.Process.

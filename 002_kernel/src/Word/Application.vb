@@ -180,13 +180,13 @@ Public Class Application
     ''' it follows the scrollbar's height.
     ''' </summary>
     Private Sub Scroll1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Scroll1.Paint
-        Const _x As Integer = 2
+        Const arrowX As Integer = 2
 
         Using arrow As New Bitmap(CORE.img_frm(8))
-            e.Graphics.DrawImage(arrow, _x, 1)
+            e.Graphics.DrawImage(arrow, arrowX, 1)
         End Using
         Using arrow As New Bitmap(CORE.img_frm(9))
-            e.Graphics.DrawImage(arrow, _x, Scroll1.Height - 18)
+            e.Graphics.DrawImage(arrow, arrowX, Scroll1.Height - 18)
         End Using
 
     End Sub
