@@ -17,7 +17,7 @@ Public Class RightMenu1
     ''' Items stack downward, each one Image3.Height tall. On Error Resume Next lets a failing step
     ''' pass silently, and the counters still advance.
     ''' </summary>
-    Public Function AddItem(ByRef _txt As String, Optional ByVal _t As Boolean = False) As Boolean
+    Public Function AddItem(ByRef _txt As String, Optional ByVal _selected As Boolean = False) As Boolean
         On Error Resume Next
         ' The array grows by one slot and keeps the existing labels, so count is always the next
         ' free index.
@@ -29,7 +29,7 @@ Public Class RightMenu1
         ' added.
         lblDynamic(count).Size = New System.Drawing.Size(Me.Width - 4, Image3.Height - 2)
         lblDynamic(count).Text = _txt
-        If _t = True Then
+        If _selected = True Then
             lblDynamic(count).BackColor = System.Drawing.Color.DarkBlue
             lblDynamic(count).ForeColor = System.Drawing.Color.White
         End If
@@ -42,9 +42,9 @@ Public Class RightMenu1
     ''' This only paints the chosen item. Earlier highlights stay, and the index must be below the
     ''' number of items added.
     ''' </summary>
-    Public Sub Selected(ByVal _int As Integer)
-        lblDynamic(_int).BackColor = Color.DarkBlue
-        lblDynamic(_int).ForeColor = Color.White
+    Public Sub Selected(ByVal _index As Integer)
+        lblDynamic(_index).BackColor = Color.DarkBlue
+        lblDynamic(_index).ForeColor = Color.White
     End Sub
     Private Sub RightMenu1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Using border As New Drawing.Pen(Color.FromArgb(135, 156, 182))

@@ -100,12 +100,12 @@ Public Class Application
     End Sub
 
     Private Sub lstProcess_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim pft As ToolHelp.Process
+        Dim selected As ToolHelp.Process
 
-        pft = lstProcess.SelectedItem
+        selected = lstProcess.SelectedItem
 
-        lblThreadCount.Text = "Thread Count: " & pft.ThreadCount
-        lblBaseAddress.Text = "Base Address: " & pft.BaseAddess
+        lblThreadCount.Text = "Thread Count: " & selected.ThreadCount
+        lblBaseAddress.Text = "Base Address: " & selected.BaseAddess
     End Sub
 
     ''' <summary>
